@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Management
 Imports System.Reflection
-Imports System.Text
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -9,23 +8,23 @@ Imports System.Text
 ' and reads what the print server stand-in received.
 Public Module Harness
 
-    ' Runs the program's own Main; once its window is up, onShown looks at it (and presses 終了).
-    Public Sub RunProgram(ByVal program As Assembly, ByVal onShown As Action(Of Form))
+    ' Runs the program's own Main; once its window is up, onShown looks at it, then 終了 is pressed.
+    Public Function RunProgram(ByVal program As Assembly, Optional ByVal onShown As Action(Of Form) = Nothing) As Form
+        Dim shown As Form = Nothing
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
-                                   For Each shown As Form In Application.OpenForms
-                                       If shown.GetType().Assembly Is program AndAlso shown.Visible Then
-                                           timer.Stop()
-                                           onShown(shown)
-                                           Return
-                                       End If
-                                   Next
+                                   shown = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Assembly Is program AndAlso f.Visible)
+                                   If shown Is Nothing Then Return
+                                   timer.Stop()
+                                   If onShown IsNot Nothing Then onShown(shown)
+                                   Press(shown, "cmdClose")
                                End Sub
         timer.Start()
         Dim main As MethodInfo = program.EntryPoint
         main.Invoke(Nothing, If(main.GetParameters().Length = 0, Nothing, New Object() {New String() {}}))
         timer.Dispose()
-    End Sub
+        Return shown
+    End Function
 
     Public Sub Press(ByVal form As Form, ByVal name As String)
         CType(form.Controls.Find(name, True)(0), Button).PerformClick()
@@ -55,18 +54,6 @@ Public Module Harness
 
     Public Sub Invoke(ByVal target As Object, ByVal name As String)
         target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-    End Sub
-
-    ' Shows the form, sets the option, presses the button, and checks that one job reached the printer,
-    ' drawn with the font where one is given.
-    Public Sub SendsOneJob(ByVal form As Form, ByVal printer As String, ByVal button As String, ByVal opt As String, ByVal font As String)
-        Using form
-            form.Show()
-            CType(form.Controls.Find(opt, True)(0), RadioButton).Checked = True
-            Dim job = PrintedJob(Sub() Press(form, button))
-            Assert.StartsWith(printer & ", ", job)
-            If font IsNot Nothing Then Assert.Contains("%%BeginResource: font " & font, Encoding.ASCII.GetString(Document(job)))
-        End Using
     End Sub
 
     ' The print server's queue, as "PRINTER, JOBID", through the printing system.

@@ -11,15 +11,12 @@ Public Class Program16Tests
 
     <Fact>
     Public Sub StartOpensTheMonitorAnd終了ClosesIt()
-        Dim shown As Form = Nothing
         Dim monitor As StatusAPI = Nothing
         Dim openWhileShown As Boolean
-        RunProgram(GetType(Program16.Form1).Assembly, Sub(form)
-                                                          shown = form
-                                                          monitor = CType(Field(form, "m_objAPI"), StatusAPI)
-                                                          openWhileShown = monitor.IsValid
-                                                          Press(form, "cmdClose")
-                                                      End Sub)
+        Dim shown As Form = RunProgram(GetType(Program16.Form1).Assembly, Sub(form)
+                                                                              monitor = CType(Field(form, "m_objAPI"), StatusAPI)
+                                                                              openWhileShown = monitor.IsValid
+                                                                          End Sub)
         Assert.Equal("Step14　強制リセット", shown.Text)
         Assert.True(openWhileShown)
         Assert.False(monitor.IsValid)
