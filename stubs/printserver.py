@@ -109,8 +109,7 @@ class Handler(http.server.BaseHTTPRequestHandler):
             with lock:
                 listed = [(j, p) for j, p in sorted(jobs.items()) if name in (None, p)]
             self.send(200, answer(request_id, 0, [(0x02, [
-                attr(0x21, "job-id", j), attr(0x45, "job-printer-uri", base + p), attr(0x23, "job-state", 3),
-                attr(0x42, "job-name", "Testing")]) for j, p in listed]))
+                attr(0x21, "job-id", j), attr(0x45, "job-printer-uri", base + p)]) for j, p in listed]))
         elif op == 0x0008:  # Cancel-Job
             job_id = attrs.get("job-id", int(attrs.get("job-uri", "/0").rsplit("/", 1)[-1]))
             with lock:
