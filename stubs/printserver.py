@@ -39,9 +39,7 @@ def parse(body):
 
 
 def attr(tag, name, value):
-    if isinstance(value, bool):
-        value = bytes([value])
-    elif isinstance(value, int):
+    if isinstance(value, int):
         value = struct.pack(">i", value)
     else:
         value = value.encode()
@@ -93,18 +91,17 @@ class Handler(http.server.BaseHTTPRequestHandler):
             listed = PRINTERS if op == 0x4002 else [name]
             self.send(200, answer(request_id, 0, [(0x04, [
                 attr(0x42, "printer-name", p), attr(0x45, "printer-uri-supported", base + urllib.parse.quote(p)),
-                attr(0x23, "printer-state", 3), attr(0x22, "printer-is-accepting-jobs", True),
                 attr(0x21, "printer-type", 0)]) for p in listed]))
         elif op == 0x0005 and name in PRINTERS:  # Create-Job
             with lock:
                 job_id = max(jobs, default=0) + 1
                 jobs[job_id] = name
                 open(os.path.join(SPOOL, "%d.ps" % job_id), "wb").close()
-            self.send(200, answer(request_id, 0, [(0x02, [attr(0x21, "job-id", job_id), attr(0x23, "job-state", 3)])]))
+            self.send(200, answer(request_id, 0, [(0x02, [attr(0x21, "job-id", job_id)])]))
         elif op == 0x0006 and attrs.get("job-id") in jobs:  # Send-Document
             with open(os.path.join(SPOOL, "%d.ps" % attrs["job-id"]), "ab") as document:
                 document.write(data)
-            self.send(200, answer(request_id, 0, [(0x02, [attr(0x21, "job-id", attrs["job-id"]), attr(0x23, "job-state", 3)])]))
+            self.send(200, answer(request_id, 0, [(0x02, [attr(0x21, "job-id", attrs["job-id"])])]))
         elif op == 0x000A:  # Get-Jobs: every queued job, of one printer or of all
             with lock:
                 listed = [(j, p) for j, p in sorted(jobs.items()) if name in (None, p)]
