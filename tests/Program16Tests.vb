@@ -50,14 +50,20 @@ Public Class Program16Tests
         End Using
     End Sub
 
+    ' A job queued on another printer stays.
     <Fact>
     Public Sub PaperEndCancelsThePrintedJob()
         ClearQueue()
+        Dim display As String
+        Using other As New Program02.Form1
+            other.Show()
+            display = PrintedJob(Sub() Press(other, "cmdClear"))
+        End Using
         Environment.SetEnvironmentVariable("STATUSAPI_ASB", "ASB_RECEIPT_END")
         Using form As New Program16.Form1
             form.Show()
             Assert.Equal({"ロール紙がなくなりました。", "印刷ジョブをキャンセルしました。"}, Answering(DialogResult.OK, Sub() Press(form, "cmdPrint")))
-            Assert.Empty(Queue())
+            Assert.Equal({display}, Queue())
             Assert.True(CBool(Field(form, "cancelErr")))
         End Using
     End Sub

@@ -234,8 +234,8 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' At most one job is deleted, because Exit For stops at the first job that passes the name
-    ''' test. If no job passes, findFlg stays False and the failure message is shown.
+    ''' WMI names a job "PRINTER, JOBID". At most one job is deleted, because Exit For stops at the
+    ''' first job of this printer. If no job passes, findFlg stays False and the failure message is shown.
     ''' </summary>
     Private Sub CancelJob()
         Dim findFlg As Boolean = False
@@ -246,7 +246,7 @@ Public Class Form1
 
         management_Object = printQuery.Get()
         For Each itemInstance In management_Object
-            If String.Compare(itemInstance.Properties("Name").Value.ToString(), PRINTER_NAME) <> 0 Then
+            If String.Compare(itemInstance.Properties("Name").Value.ToString().Split(","c)(0), PRINTER_NAME) = 0 Then
                 'ジョブをキャンセル
                 itemInstance.Delete()
                 findFlg = True
