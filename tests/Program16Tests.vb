@@ -32,6 +32,7 @@ Public Class Program16Tests
             Assert.StartsWith("EPSON TM-T88V Receipt, ", job)
             Assert.Contains("%%BeginResource: font IPAGothic", Encoding.ASCII.GetString(Document(job)))
             Assert.Equal({"印字が終了しました。"}, texts)
+            Assert.False(CBool(Field(Field(form, "m_objAPI"), "statusBack")))
         End Using
     End Sub
 

@@ -61,20 +61,20 @@ Public Class Form1
                     ' Ticks count 100 ns units, so dividing by 100000 gives 10 ms units; the
                     ' 150000 limit below is therefore 1500 seconds, or 25 minutes.
                     tick = Date.Now.Ticks / 100000
-                    ' This loop blocks the click handler. It ends only when StatusMonitoring sets
-                    ' isFinish or the timeout sets it here, and CancelStatusBack runs on the last
-                    ' pass.
+                    ' This loop blocks the click handler. It ends on the pass that finds isFinish set,
+                    ' by StatusMonitoring or by the timeout here, and CancelStatusBack runs on that pass.
                     Do
                         If isFinish Then
                             'コールバック関数の登録を解除
                             m_objAPI.CancelStatusBack()
+                            Exit Do
                         End If
                         'Timeout処理
                         If tick + 150000 < Date.Now.Ticks / 100000 Then
                             isFinish = True
                             isTimeout = True
                         End If
-                    Loop Until isFinish = True
+                    Loop
                     ' A timeout skips the status message, job cancel and CancelError, and goes
                     ' straight to the forced-reset prompt.
                     If isTimeout Then
