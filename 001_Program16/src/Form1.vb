@@ -35,6 +35,7 @@ Public Class Form1
 
     Private Sub cmdPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
         'StatusCallbackイベントハンドラの追加
+        RemoveHandler m_objAPI.StatusCallback, AddressOf StatusMonitoring
         AddHandler m_objAPI.StatusCallback, AddressOf StatusMonitoring
         Try
             If m_objAPI.IsValid = False Then
@@ -94,6 +95,7 @@ Public Class Form1
 
                     'プリンタが異常な場合
                 Else
+                    m_objAPI.CancelStatusBack()
                     MessageBox.Show("プリンタを利用できません。", "Program16", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
             Else
@@ -154,12 +156,14 @@ Public Class Form1
         e.Graphics.DrawString("消費税 5.0%                   ￥1,000", fnt, Brushes.Black, intX, intY)
         intY += lineHeight
         e.Graphics.DrawString("_____________________________________", fnt, Brushes.Black, intX, intY)
+        fnt.Dispose()
         fnt = New System.Drawing.Font("ＭＳ ゴシック", 20, FontStyle.Regular, GraphicsUnit.Point)
         ' The pitch is recomputed for the 20-point font, so the gap before the total scales with
         ' the larger text.
         lineHeight = fnt.GetHeight(e.Graphics) - 4
         intY = intY + lineHeight * 1.25
         e.Graphics.DrawString("合計      ￥21,000", fnt, Brushes.Black, intX - 1, intY)
+        fnt.Dispose()
 
         fnt = New System.Drawing.Font("ＭＳ ゴシック", 10, FontStyle.Regular, GraphicsUnit.Point)
 
@@ -170,6 +174,7 @@ Public Class Form1
         e.Graphics.DrawString("お預り                      ￥25,000", fnt, Brushes.Black, intX, intY)
         intY += lineHeight
         e.Graphics.DrawString("お釣り                       ￥4,000", fnt, Brushes.Black, intX, intY)
+        fnt.Dispose()
 
         ' The receipt always fits on a single page.
         e.HasMorePages = False
@@ -269,6 +274,13 @@ Public Class Form1
             m_objAPI.CloseMonPrinter()
         End If
         Me.Close()
+    End Sub
+
+    ' The title bar's close box closes the form without 終了.
+    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        If m_objAPI.IsValid Then
+            m_objAPI.CloseMonPrinter()
+        End If
     End Sub
 
     ''' <summary>

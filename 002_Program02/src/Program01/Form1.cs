@@ -43,6 +43,10 @@ namespace Program01 {
 			if(disposing && components != null) {
 				components.Dispose();
 			}
+			if(disposing) {
+				controlFont?.Dispose();
+				DMDLineFont?.Dispose();
+			}
 			base.Dispose(disposing);
 		}
 
@@ -175,6 +179,8 @@ namespace Program01 {
 		}
 		// フォントを設定
 		private void SetFont() {
+			controlFont?.Dispose();
+			DMDLineFont?.Dispose();
 			controlFont = new Font("Consolas",9);
 			if (optLine1.Checked) {
 				// The face name must match an installed font exactly, full-width characters

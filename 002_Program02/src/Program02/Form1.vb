@@ -34,7 +34,10 @@ Partial Public Class Form1
     '使用するフォントを設定
     Private Sub SetFont()
 
-        ' Rebuilt on every call, so font choices take effect on the next button press.
+        ' Rebuilt on every call, so font choices take effect on the next button press; the
+        ' fonts of the last press are released first.
+        If controlFont IsNot Nothing Then controlFont.Dispose()
+        If DMDLineFont IsNot Nothing Then DMDLineFont.Dispose()
         controlFont = New System.Drawing.Font("Arial", 14, FontStyle.Regular, GraphicsUnit.Point)
 
         ' The else branch covers optLine4 and also the case where no option is checked; the
