@@ -245,12 +245,10 @@ Public Class Form1
     Private Sub CancelJob()
         Dim findFlg As Boolean = False
         Dim itemInstance As ManagementObject
-        Dim management_Object As ManagementObjectCollection
         Dim printQuery As New ManagementObjectSearcher("SELECT * FROM Win32_PrintJob")
 
 
-        management_Object = printQuery.Get()
-        For Each itemInstance In management_Object
+        For Each itemInstance In printQuery.Get()
             If String.Compare(itemInstance.Properties("Name").Value.ToString().Split(","c)(0), PRINTER_NAME) = 0 Then
                 'ジョブをキャンセル
                 itemInstance.Delete()
